@@ -142,7 +142,7 @@ Public Class solroTixClass
             HttpW = Nothing
         Catch ex As Exception
         End Try
-
+        Return True
     End Function
 
     Public Function 陣列_合併(ByVal ParamArray 陣列()() As Byte) As Byte()

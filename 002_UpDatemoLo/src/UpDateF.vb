@@ -80,7 +80,7 @@ Public Class UpDateF
     Private Function checkdotNet() As Boolean
 
         Dim ii As Boolean = False
-        Using registry = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
+        Using registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
             For Each tt In registry.GetSubKeyNames
                 If tt.Contains("v4") Then
                     ii = True
@@ -93,7 +93,7 @@ Public Class UpDateF
     End Function
     Private Function checkVC2015X86() As Boolean
         Dim ii As Boolean = False
-        Using registry = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\")
+        Using registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\")
             Dim name As String = ""
             For Each keyName In registry.GetSubKeyNames
 
@@ -523,8 +523,8 @@ Public Class UpDateF
     Private Function 位於資料夾內(基底路徑 As String, 相對路徑 As String) As Boolean
         Try
             Dim basePath As String = System.IO.Path.GetFullPath(基底路徑)
-            If Not basePath.EndsWith("\") Then
-                basePath &= "\"
+            If Not basePath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
+                basePath &= System.IO.Path.DirectorySeparatorChar
             End If
             Dim fullPath As String = System.IO.Path.GetFullPath(System.IO.Path.Combine(basePath, 相對路徑))
             Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase) AndAlso fullPath.Length > basePath.Length

@@ -23,7 +23,7 @@ Public Class NavigatorWebPage
         ' Returned without being probed when no listed link answers.
         Dim link As String = _defaultLink
         Dim responseText As String = String.Empty
-        For Each str In _links
+        For Each str As String In _links
             ' The timestamp query makes each probe URL differ per second; 5000 is passed as the
             ' timeout.
             HttpOK = 公開函數.HTTP_GET(str & "?da=" & DateTime.Now.ToString("yyyyMMddhhmmss"), responseText, 5000)
