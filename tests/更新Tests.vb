@@ -51,6 +51,28 @@ Public Class 更新Tests
     End Sub
 
     <Fact>
+    Public Sub 更新含solroTix而它正在執行時不更新()
+        Dim 根 As String = 程式資料夾("1012")
+        Dim 執行中 As String = Path.Combine(新資料夾(), "solroTix.exe")
+        File.Copy("/bin/sleep", 執行中)
+        Using 程式 As Process = Process.Start(執行中, "60")
+            Dim 表單 As New UpDateF()
+            表單.根目錄 = 根 & "\"
+            表單.版本 = 0
+            表單.Show()
+            ' The updater's message box, shown on its download thread, is closed as a user would.
+            Assert.True(等到(Function() Application.OpenForms.Count > 1, 30))
+            Dim 訊息 As Form = Application.OpenForms.Cast(Of Form).First(Function(f) f IsNot 表單)
+            訊息.Invoke(Sub() 訊息.Close())
+            Assert.True(等到(Function() 表單.IsDisposed, 10))
+            程式.Kill()
+        End Using
+        Assert.Equal("1012", File.ReadAllLines(Path.Combine(根, "check.ini"))(0))
+        Assert.Equal("#!/bin/sh" & vbLf & "touch started" & vbLf, File.ReadAllText(Path.Combine(根, "solroTix.exe")))
+        Assert.False(File.Exists(Path.Combine(根, "started")))
+    End Sub
+
+    <Fact>
     Public Sub 每個載點都用過一次才重複()
         Using 表單 As New UpDateF()
             表單.Url = New String() {"a", "b", "c"}

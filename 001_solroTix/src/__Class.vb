@@ -42,10 +42,10 @@ Public Class 聚焦Class
         End If
         If fbd.ShowDialog() = DialogResult.OK Then
             Dim FilePath As String = fbd.SelectedPath
-            ' These checks look anywhere in the path, not just at the end. Choosing D:\Game gives
-            ' D:\Game\bin\zhtw_hd\gameupdater.exe, and the fallback below tries
-            ' D:\Game\bin\zhtw\gameupdater.exe.
-            If Not FilePath.Contains("bin") Then
+            ' These checks look anywhere in the path, not just at the end: for a folder named bin, and
+            ' for the letters zhtw_hd. Choosing D:\Game gives D:\Game\bin\zhtw_hd\gameupdater.exe, and
+            ' the fallback below tries D:\Game\bin\zhtw\gameupdater.exe.
+            If Not (FilePath & "\").Contains("\bin\") Then
                 FilePath = FilePath + "\bin"
             End If
             If Not FilePath.Contains("zhtw_hd") Then
@@ -143,36 +143,43 @@ Public Class 聚焦Class
     End Sub
 
     Public Sub OnTimedEvent(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
-        Dim whiteList = ""
-        Dim strResponse = ""
-        totalTime = totalTime - 1
-        If (HTTP_POST("https://account.service.example/gameacc/whitelist", "cmd=check&molokey=" & publicSolrotixMeMain.Molo登入_資訊.Key, whiteList, 5000)) Then
-            ' While the whitelist reply contains ":0,", verification has not completed and this
-            ' tick does nothing more. A failed whitelist call also just uses up a tick.
-            If Not whiteList.Contains(":0,") Then
-                If HTTP_POST(setInfo("focusAccountOTP"), publicParam, strResponse, 5000) Then
-                    ' A second "-1" after verification ends polling as a failure rather than
-                    ' waiting again.
-                    If (strResponse.Contains("-1")) Then
-                        timerPost.Stop()
-                        publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
-                        publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 whiteList - 回應資料錯誤 - moLo遊戲庫")
+        ' A tick that comes while the one before still waits on the server is skipped, so two ticks
+        ' never count down or start the game together.
+        If Not Threading.Monitor.TryEnter(timerPost) Then Return
+        Try
+            Dim whiteList = ""
+            Dim strResponse = ""
+            totalTime = totalTime - 1
+            If (HTTP_POST("https://account.service.example/gameacc/whitelist", "cmd=check&molokey=" & publicSolrotixMeMain.Molo登入_資訊.Key, whiteList, 5000)) Then
+                ' While the whitelist reply contains ":0,", verification has not completed and this
+                ' tick does nothing more. A failed whitelist call also just uses up a tick.
+                If Not whiteList.Contains(":0,") Then
+                    If HTTP_POST(setInfo("focusAccountOTP"), publicParam, strResponse, 5000) Then
+                        ' A second "-1" after verification ends polling as a failure rather than
+                        ' waiting again.
+                        If (strResponse.Contains("-1")) Then
+                            timerPost.Stop()
+                            publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                            publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 whiteList - 回應資料錯誤 - moLo遊戲庫")
+                        Else
+                            timerPost.Stop()
+                            PostGetOtpSecuess(strResponse)
+                            publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                        End If
                     Else
                         timerPost.Stop()
-                        PostGetOtpSecuess(strResponse)
+                        PostGetOtpFail(strResponse)
                         publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
                     End If
-                Else
-                    timerPost.Stop()
-                    PostGetOtpFail(strResponse)
-                    publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
                 End If
             End If
-        End If
-        If (totalTime < 0) Then
-            timerPost.Stop()
-            publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
-        End If
+            If (totalTime < 0) Then
+                timerPost.Stop()
+                publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+            End If
+        Finally
+            Threading.Monitor.Exit(timerPost)
+        End Try
     End Sub
 
     ''' <summary>
@@ -229,8 +236,8 @@ Public Class 聚焦Class
     End Sub
 
     Public Sub PostGetOtpFail(ByVal 回傳資料 As String)
-        publicSolrotixMeMain.web元件.Document.InvokeScript("gClose")
-        publicSolrotixMeMain.提示訊息_顯示("遊戲登入失敗 - moLo遊戲庫 -" & 回傳資料)
+        publicSolrotixMeMain.通道_委任_JS執行("gClose")
+        publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - moLo遊戲庫 -" & 回傳資料)
     End Sub
 
     Public Sub 網頁事件_取得聚焦帳號列表(ByRef mSolrotixMeMain As SolrotixMeMain, ByVal mGameSetting As GameSetting)

@@ -20,8 +20,8 @@ Public Class solroTixClass
 
 
         '取代檔名正反斜線
-        下載網址.Replace("\", "/")
-        儲存位置.Replace("\\", "\")
+        下載網址 = 下載網址.Replace("\", "/")
+        儲存位置 = 儲存位置.Replace("\\", "\")
 
         Dim HttpW As Net.HttpWebRequest
         Dim webStream As IO.Stream
@@ -110,7 +110,7 @@ Public Class solroTixClass
             Try
                 Dim 裂開() As String = 儲存位置.Split("\"c)
                 Dim 資料夾 As String = Mid(儲存位置, 1, 儲存位置.Length - 裂開(裂開.Length - 1).Length)
-                If IO.Directory.Exists(資料夾) = False Then
+                If 資料夾 <> "" AndAlso IO.Directory.Exists(資料夾) = False Then
                     IO.Directory.CreateDirectory(資料夾)
                 End If
                 If D檔案內容 Is Nothing Then
@@ -123,6 +123,8 @@ Public Class solroTixClass
                 RaiseEvent 下載完畢(下載網址, 儲存位置, 檔名, 版本)
             Catch ex As Exception
                 錯誤訊息 = ex.Message
+                webStream.Close()
+                HttpW.GetResponse.Close()
                 Return False
             End Try
         End If

@@ -106,6 +106,7 @@ Public Class UpDateF
                         ii = True
                     End If
                 End If
+                k.Close()
             Next
         End Using
         Return ii
@@ -333,8 +334,8 @@ Public Class UpDateF
                     tFile.MD5 = tt(2)
                     If 比對MD5(tFile.url相對路徑, tFile.MD5) = 1 Or 比對MD5(tFile.url相對路徑, tFile.MD5) = 0 Then
                         If Not Me.col需下載.Contains(tFile.url相對路徑) Then
-                            If tFileSoft.url相對路徑 = "solroTix.exe" Then
-                                If System.Diagnostics.Process.GetProcessesByName("solroTix").Length > 1 Then
+                            If tFile.url相對路徑 = "solroTix.exe" Then
+                                If System.Diagnostics.Process.GetProcessesByName("solroTix").Length > 0 Then
                                     MsgBox("必須關閉所有正在執行的 solroTix App  才能順利更新!")
                                     關閉()
                                     Exit Sub
@@ -572,11 +573,9 @@ Public Class UpDateF
     End Function
 
     Private Sub CheckTime_Tick(sender As Object, e As EventArgs) Handles CheckTime.Tick
-        vs2015X86.installYn = False
-
         If net.installYn = False OrElse net.installingYn Then
             If net.downEnable AndAlso net.downFileOkYn Then
-                net.installingYn = 檢查是否安裝中("")
+                net.installingYn = 檢查是否安裝中("dotNetFx40_Full_x86_x64")
                 If net.installingYn = False Then
                     net.installYn = checkdotNet()
                     If net.installYn AndAlso vs2015X86.installYn = False Then

@@ -27,8 +27,9 @@ Public Class 執行緒_單一任務
             If gas > 0 Then
                 For i = 1 To gas
                     ' Collection is 1-based, so item 1 is the oldest call, keeping arrival order.
-                    Dim ob() As Object = col.Item(1) '先取第一筆出來
+                    Dim ob() As Object
                     SyncLock col
+                        ob = col.Item(1) '先取第一筆出來
                         col.Remove(1) '刪除第一筆
                     End SyncLock
                     ' Handlers run one at a time on this worker thread, not the UI thread.

@@ -32,7 +32,7 @@ Public Class MsgHandler
     Public Sub writeState()
         ' Only the file's existence is checked later; nothing is written into it.
         If Not IO.File.Exists(Application.StartupPath & "\installedstate.ini") Then
-            IO.File.Open(Application.StartupPath & "\installedstate.ini", IO.FileMode.Create)
+            IO.File.Open(Application.StartupPath & "\installedstate.ini", IO.FileMode.Create).Close()
         End If
     End Sub
 

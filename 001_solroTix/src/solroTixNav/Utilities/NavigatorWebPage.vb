@@ -37,7 +37,7 @@ Public Class NavigatorWebPage
     Protected Sub _Shuffle(Of T)(ByRef data As T())
         Dim r As New Random
         For n As Integer = 0 To data.GetUpperBound(0)
-            Dim k As Integer = r.Next(0, n) : Dim temp As T = data(k)
+            Dim k As Integer = r.Next(0, n + 1) : Dim temp As T = data(k)
             data(k) = data(n) : data(n) = temp
         Next
     End Sub
