@@ -1,6 +1,3 @@
-Imports mshtml
-Imports Newtonsoft
-
 Public Class 聚焦Class
 
     ''' <summary>
@@ -15,10 +12,10 @@ Public Class 聚焦Class
     ''' through web元件.Document.
     ''' </summary>
     Private timerPost As New System.Timers.Timer()
-    Private publicSolrotixMeMain As SolrotixMeMain
-    Private publicParam As String
-    Private publicGamePath As String
-    Private PublicGameId As String
+    Private pendingSolrotixMeMain As SolrotixMeMain
+    Private pendingPostData As String
+    Private pendingGamePath As String
+    Private pendingGameId As String
     ''' <summary>
     ''' Countdown for phone-verification polling. At 2000 ms per tick, starting from 60 and stopping
     ''' once it drops below 0 allows 61 ticks, about 122 seconds.
@@ -33,8 +30,8 @@ Public Class 聚焦Class
 
     Public Sub 網頁事件_設定遊戲開啟路徑(ByRef mSolrotixMeMain As SolrotixMeMain)
         ' Captured before the dialog so the cursor can be restored afterwards.
-        Dim currentMoseX As Integer = Cursor.Position.X
-        Dim currentMoseY As Integer = Cursor.Position.Y
+        Dim currentMouseX As Integer = Cursor.Position.X
+        Dim currentMouseY As Integer = Cursor.Position.Y
         Dim fbd As New FolderBrowserDialog()
         fbd.ShowNewFolderButton = False
         If JX.gamepath <> "" Then
@@ -56,7 +53,7 @@ Public Class 聚焦Class
                 FilePath = FilePath.Replace("zhtw_hd", "zhtw")
                 If Not IO.File.Exists(FilePath) Then
                     MessageBox.Show("設定失敗! 此目錄找不到該遊戲執行檔，請設定正確遊戲路徑")
-                    SetCursorPos(currentMoseX, currentMoseY)
+                    SetCursorPos(currentMouseX, currentMouseY)
                     Return
                 End If
             End If
@@ -72,12 +69,12 @@ Public Class 聚焦Class
         End If
         ' After OK or Cancel the cursor lands 130 px left of where it was. The not-found path
         ' above restores the exact spot instead.
-        SetCursorPos(currentMoseX - 130, currentMoseY)
+        SetCursorPos(currentMouseX - 130, currentMouseY)
     End Sub
     Public Function 網頁事件_點選聚焦帳號列表(ByRef mSolrotixMeMain As SolrotixMeMain, ByRef e As System.Windows.Forms.HtmlElement) As Boolean
         ' Game 14 requires the terms checkbox. Any exception while reading it, such as a missing
         ' checkVal element, closes the dialog and aborts.
-        If "14" = e.GetAttribute("game_id").ToString Then
+        If "14" = e.GetAttribute("game_id") Then
             Try
                 Dim EL As System.Windows.Forms.HtmlElement = mSolrotixMeMain.web元件.Document.GetElementById("checkVal")
                 Dim strCheckVal As String = EL.GetAttribute("value")
@@ -93,35 +90,33 @@ Public Class 聚焦Class
 
         mSolrotixMeMain.web元件.Document.InvokeScript("gLoading")
 
-        Dim Url As String
+        Dim postData As String
 
         Dim strResponse As String = ""
 
         ' Time is 14 digits of local time.
-        Url = "time=" & Date.Now.ToString("yyyyMMddHHmmss")
-        Url += "&mologuid=" & mSolrotixMeMain.Molo登入_資訊.連線識別碼
-        Url += "&info=" & mSolrotixMeMain.Molo登入_資訊.取得OTP()
-        Url += "&game_id=" & e.GetAttribute("game_id").ToString
-        Url += "&account=" & e.GetAttribute("account").ToString
-
-        Dim UrlPOST As String = ""
+        postData = "time=" & Date.Now.ToString("yyyyMMddHHmmss")
+        postData += "&mologuid=" & mSolrotixMeMain.Molo登入_資訊.連線識別碼
+        postData += "&info=" & mSolrotixMeMain.Molo登入_資訊.取得OTP()
+        postData += "&game_id=" & e.GetAttribute("game_id")
+        postData += "&account=" & e.GetAttribute("account")
 
         ' Kept in fields because the polling timer resends exactly this request, including the
         ' original time and OTP info, and needs the account's path and game id afterwards.
-        publicSolrotixMeMain = mSolrotixMeMain
-        publicParam = Url
-        publicGamePath = e.GetAttribute("gamePath").ToString
-        PublicGameId = e.GetAttribute("game_id").ToString
+        pendingSolrotixMeMain = mSolrotixMeMain
+        pendingPostData = postData
+        pendingGamePath = e.GetAttribute("gamePath")
+        pendingGameId = e.GetAttribute("game_id")
         ' A "-1" anywhere in the reply means phone verification is pending, so polling starts
         ' instead of launching.
-        If (HTTP_POST(setInfo("focusAccountOTP"), Url, UrlPOST, 5000)) Then
-            If (UrlPOST.Contains("-1")) Then
+        If (HTTP_POST(setInfo("focusAccountOTP"), postData, strResponse, 5000)) Then
+            If (strResponse.Contains("-1")) Then
                 CheckPhone()
             Else
-                PostGetOtpSecuess(UrlPOST)
+                PostGetOtpSuccess(strResponse)
             End If
         Else
-            PostGetOtpFail(UrlPOST)
+            PostGetOtpFail(strResponse)
         End If
 
         ' Always returns False, whatever the outcome.
@@ -129,8 +124,8 @@ Public Class 聚焦Class
     End Function
 
     Public Sub CheckPhone()
-        publicSolrotixMeMain.web元件.Document.InvokeScript("gClose")
-        publicSolrotixMeMain.web元件.Document.InvokeScript("reciprocalMsg")
+        pendingSolrotixMeMain.web元件.Document.InvokeScript("gClose")
+        pendingSolrotixMeMain.web元件.Document.InvokeScript("reciprocalMsg")
         RunTimer()
     End Sub
 
@@ -150,32 +145,32 @@ Public Class 聚焦Class
             Dim whiteList = ""
             Dim strResponse = ""
             totalTime = totalTime - 1
-            If (HTTP_POST("https://account.service.example/gameacc/whitelist", "cmd=check&molokey=" & publicSolrotixMeMain.Molo登入_資訊.Key, whiteList, 5000)) Then
+            If (HTTP_POST("https://account.service.example/gameacc/whitelist", "cmd=check&molokey=" & pendingSolrotixMeMain.Molo登入_資訊.Key, whiteList, 5000)) Then
                 ' While the whitelist reply contains ":0,", verification has not completed and this
                 ' tick does nothing more. A failed whitelist call also just uses up a tick.
                 If Not whiteList.Contains(":0,") Then
-                    If HTTP_POST(setInfo("focusAccountOTP"), publicParam, strResponse, 5000) Then
+                    If HTTP_POST(setInfo("focusAccountOTP"), pendingPostData, strResponse, 5000) Then
                         ' A second "-1" after verification ends polling as a failure rather than
                         ' waiting again.
                         If (strResponse.Contains("-1")) Then
                             timerPost.Stop()
-                            publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
-                            publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 whiteList - 回應資料錯誤 - moLo遊戲庫")
+                            pendingSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                            pendingSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 whiteList - 回應資料錯誤 - moLo遊戲庫")
                         Else
                             timerPost.Stop()
-                            PostGetOtpSecuess(strResponse)
-                            publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                            PostGetOtpSuccess(strResponse)
+                            pendingSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
                         End If
                     Else
                         timerPost.Stop()
                         PostGetOtpFail(strResponse)
-                        publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                        pendingSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
                     End If
                 End If
             End If
             If (totalTime < 0) Then
                 timerPost.Stop()
-                publicSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
+                pendingSolrotixMeMain.通道_委任_JS執行("reciprocalMsgClose")
             End If
         Finally
             Threading.Monitor.Exit(timerPost)
@@ -186,78 +181,78 @@ Public Class 聚焦Class
     ''' The reply is URL-decoded and split on tabs. Field 0 is "0" for failure, with field 1 holding
     ''' an error code; otherwise field 1 is the login token.
     ''' </summary>
-    Public Sub PostGetOtpSecuess(ByVal 回傳資料 As String)
+    Public Sub PostGetOtpSuccess(ByVal 回傳資料 As String)
 
         回傳資料 = System.Web.HttpUtility.UrlDecode(回傳資料)
 
         Dim strResponseArr As String() = 回傳資料.Split(New [Char]() {vbTab})
 
         If (strResponseArr.Length < 2) Then
-            publicSolrotixMeMain.通道_委任_JS執行("g1Close()")
-            publicSolrotixMeMain.通道_委任_JS執行("gClose")
-            publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - 回應資料錯誤 - moLo遊戲庫")
+            pendingSolrotixMeMain.通道_委任_JS執行("g1Close()")
+            pendingSolrotixMeMain.通道_委任_JS執行("gClose")
+            pendingSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - 回應資料錯誤 - moLo遊戲庫")
             Return
         End If
 
         If (strResponseArr(0) = "0") Then
-            publicSolrotixMeMain.通道_委任_JS執行("g1Close")
-            publicSolrotixMeMain.通道_委任_JS執行("gClose")
-            publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - moLo遊戲庫：" & focusErrorConvert(strResponseArr(1)))
+            pendingSolrotixMeMain.通道_委任_JS執行("g1Close")
+            pendingSolrotixMeMain.通道_委任_JS執行("gClose")
+            pendingSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - moLo遊戲庫：" & focusErrorConvert(strResponseArr(1)))
         Else
 
 
             Dim strError As String = ""
-            If "14" = PublicGameId Then
+            If "14" = pendingGameId Then
                 Dim otp As String = ""
                 Try
                     ' A token of the form "user#token" becomes "/u:user /t:token". Without a "#",
                     ' the exception is swallowed and otp stays empty.
-                    otp = "/u:" + strResponseArr(1).Split(New [Char]() {"#"c})(0).ToString + " /t:" + strResponseArr(1).Split(New [Char]() {"#"c})(1).ToString
+                    otp = "/u:" + strResponseArr(1).Split(New [Char]() {"#"c})(0) + " /t:" + strResponseArr(1).Split(New [Char]() {"#"c})(1)
                 Catch ex As Exception
                     'Do Nothing
                 End Try
                 ' Game 14 launches only from a path containing "zhtw_hd".
-                If Not publicGamePath.Contains("zhtw_hd") Then
-                    publicSolrotixMeMain.通道_委任_JS執行提示訊息("目前已無法使用現行版，還請由重製版登入")
+                If Not pendingGamePath.Contains("zhtw_hd") Then
+                    pendingSolrotixMeMain.通道_委任_JS執行提示訊息("目前已無法使用現行版，還請由重製版登入")
                 Else
-                    If Not publicSolrotixMeMain.Molo登入_資訊.ap登入(strError, publicGamePath, otp) Then
-                        publicSolrotixMeMain.通道_委任_JS執行提示訊息(strError)
+                    If Not pendingSolrotixMeMain.Molo登入_資訊.ap登入(strError, pendingGamePath, otp) Then
+                        pendingSolrotixMeMain.通道_委任_JS執行提示訊息(strError)
                     End If
                 End If
             Else
-                If Not publicSolrotixMeMain.Molo登入_資訊.ap登入(strError, publicGamePath, strResponseArr(1)) Then
-                    publicSolrotixMeMain.通道_委任_JS執行提示訊息(strError)
+                If Not pendingSolrotixMeMain.Molo登入_資訊.ap登入(strError, pendingGamePath, strResponseArr(1)) Then
+                    pendingSolrotixMeMain.通道_委任_JS執行提示訊息(strError)
                 End If
             End If
-            publicSolrotixMeMain.通道_委任_JS執行("g1Close")
+            pendingSolrotixMeMain.通道_委任_JS執行("g1Close")
             ' Cleared after every launch attempt, whether or not ap登入 succeeded.
-            publicSolrotixMeMain.暫存目標_登入遊戲 = ""
+            pendingSolrotixMeMain.暫存目標_登入遊戲 = ""
         End If
     End Sub
 
     Public Sub PostGetOtpFail(ByVal 回傳資料 As String)
-        publicSolrotixMeMain.通道_委任_JS執行("gClose")
-        publicSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - moLo遊戲庫 -" & 回傳資料)
+        pendingSolrotixMeMain.通道_委任_JS執行("gClose")
+        pendingSolrotixMeMain.通道_委任_JS執行提示訊息("遊戲登入失敗 - moLo遊戲庫 -" & 回傳資料)
     End Sub
 
     Public Sub 網頁事件_取得聚焦帳號列表(ByRef mSolrotixMeMain As SolrotixMeMain, ByVal mGameSetting As GameSetting)
         If (mGameSetting.公司別.ToLower = "focus") Then
-            Dim Url As String
+            Dim postData As String
             mSolrotixMeMain.web元件.Document.InvokeScript("gLoading")
             Dim strResponse As String = ""
 
-            Url = "time=" & Date.Now.ToString("yyyyMMddHHmmss")
+            postData = "time=" & Date.Now.ToString("yyyyMMddHHmmss")
 
             ' Only game IDs containing "225_A" request a list.
             If (mGameSetting.gameID.Contains("225_A")) Then
-                Url += "&mologuid=" & mSolrotixMeMain.Molo登入_資訊.連線識別碼
-                Url += "&info=" & mSolrotixMeMain.Molo登入_資訊.取得OTP()
-                Url += "&game_id=" & mGameSetting.廠商遊戲id
+                postData += "&mologuid=" & mSolrotixMeMain.Molo登入_資訊.連線識別碼
+                postData += "&info=" & mSolrotixMeMain.Molo登入_資訊.取得OTP()
+                postData += "&game_id=" & mGameSetting.廠商遊戲id
             Else
                 Return
             End If
 
-            If (HTTP_POST(setInfo("focusAccountList"), Url, strResponse, 5000)) Then
+            If (HTTP_POST(setInfo("focusAccountList"), postData, strResponse, 5000)) Then
                 Dim strResponseArr As String() = strResponse.Split(New [Char]() {vbTab})
 
                 If (strResponseArr.Length < 2) Then
@@ -318,9 +313,6 @@ Public Class 聚焦Class
                 mSolrotixMeMain.web元件.Document.InvokeScript("g1Close")
                 mSolrotixMeMain.提示訊息_顯示("取得帳號列表失敗 - moLo遊戲庫 - " & strResponse)
             End If
-
-        Else
-
         End If
     End Sub
 
