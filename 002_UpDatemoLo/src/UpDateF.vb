@@ -23,25 +23,25 @@ Public Class UpDateF
     Private m_已下載數 As Long
 
     Private 搬移檔案_是否無誤 As Boolean = True
-    Dim tempFlag As Boolean = False
-    Dim waitItmevc2015 As Integer = 0
-    Dim waitItmeNet As Integer = 0
+    Dim vs2015X86安裝已開啟 As Boolean = False
+    Dim waitTimeVc2015 As Integer = 0
+    Dim waitTimeNet As Integer = 0
     Private Sub UpDateF_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         關閉Yn = True
         If Not http Is Nothing Then
             http.Dispose()
         End If
-        Dim dd As New System.IO.DirectoryInfo(根目錄 & "update\")
+        Dim 更新資料夾 As New System.IO.DirectoryInfo(根目錄 & Me.local存檔路徑)
         Try
-            If dd.Exists Then
-                dd.Delete(True)
+            If 更新資料夾.Exists Then
+                更新資料夾.Delete(True)
             End If
         Catch ex As Exception
 
         End Try
 
     End Sub
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub UpDateF_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         net = New SoftwareInfoBase("net\", "dotNetFx40_Full_x86_x64.exe", checkdotNet())
         vs2015X86 = New SoftwareInfoBase("net\", "vc_redist.x86.exe", checkVC2015X86())
         Label1.Parent = Me.PictureBox1
@@ -79,20 +79,20 @@ Public Class UpDateF
 
     Private Function checkdotNet() As Boolean
 
-        Dim ii As Boolean = False
+        Dim 已安裝 As Boolean = False
         Using registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
-            For Each tt In registry.GetSubKeyNames
-                If tt.Contains("v4") Then
-                    ii = True
+            For Each 版本名稱 In registry.GetSubKeyNames
+                If 版本名稱.Contains("v4") Then
+                    已安裝 = True
                     Exit For
                 End If
             Next
         End Using
 
-        Return ii
+        Return 已安裝
     End Function
     Private Function checkVC2015X86() As Boolean
-        Dim ii As Boolean = False
+        Dim 已安裝 As Boolean = False
         Using registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\")
             Dim name As String = ""
             For Each keyName In registry.GetSubKeyNames
@@ -103,13 +103,13 @@ Public Class UpDateF
                 If name <> "" AndAlso (name.Contains("Microsoft Visual C++ 2015 Redistributable (x86)") Or name.Contains("Microsoft Visual C++ 2017 Redistributable (x86)")) Then
                     Dim data = CStr(k.GetValue("Installed", ""))
                     If data = "1" Then
-                        ii = True
+                        已安裝 = True
                     End If
                 End If
                 k.Close()
             Next
         End Using
-        Return ii
+        Return 已安裝
     End Function
     Public Sub 取得連線資料()
         Dim ttstr() As String = Mo.讀取ini檔(根目錄 & checkFileName)
@@ -129,9 +129,9 @@ Public Class UpDateF
             If Not System.IO.Directory.Exists(根目錄 & Me.local存檔路徑) Then
                 System.IO.Directory.CreateDirectory(根目錄 & Me.local存檔路徑)
             End If
-            Dim fgd = System.IO.Directory.GetFiles(根目錄 & Me.local存檔路徑)
-            For i As Integer = 0 To fgd.Length - 1 Step 1
-                System.IO.File.Delete(fgd(i))
+            Dim 舊檔案 = System.IO.Directory.GetFiles(根目錄 & Me.local存檔路徑)
+            For i As Integer = 0 To 舊檔案.Length - 1 Step 1
+                System.IO.File.Delete(舊檔案(i))
             Next
         Catch ex As Exception
         End Try
@@ -228,11 +228,7 @@ Public Class UpDateF
             可下載位置 = Me.取得可用位置()
             tFile.已下載次數 += 1
 
-            If tFile.url相對路徑 = checkFileName Then
-                http.下載檔案(可下載位置 + tFile.版本 + tFile.url相對路徑, 根目錄 & tFile.存檔相對路徑, tFile)
-            Else
-                http.下載檔案(可下載位置 + tFile.版本 + tFile.url相對路徑, 根目錄 & tFile.存檔相對路徑, tFile)
-            End If
+            http.下載檔案(可下載位置 + tFile.版本 + tFile.url相對路徑, 根目錄 & tFile.存檔相對路徑, tFile)
         Else
             MsgBox(下載網址 & "下載失敗 請重新開啟程式，或連絡客服(04-12345678)人員處理 B0003" & 錯誤訊息)
             關閉()
@@ -249,8 +245,8 @@ Public Class UpDateF
             Exit Sub
         End If
         If 附帶資訊.url相對路徑 = checkFileName Then
-            Dim cc() As String = System.IO.File.ReadAllLines(位置)
-            m_最新版號 = cc(0)
+            Dim check內容() As String = System.IO.File.ReadAllLines(位置)
+            m_最新版號 = check內容(0)
             If Val(版號) < Val(m_最新版號) Then
                 '有新版本需要下載
                 For i As Integer = CInt(Val(m_最新版號)) To CInt(Val(版號) + 1) Step -1
@@ -305,8 +301,6 @@ Public Class UpDateF
 
         Else
             Me.m下載進度 += 1
-            If m下載總數 > 0 Then
-            End If
 
             Dim tFileSoft As 檔案物件 = CType(附帶資訊, 檔案物件)
 
@@ -322,16 +316,16 @@ Public Class UpDateF
                 verData = st(st.Length - 1).Substring(0, st(st.Length - 1).Length - 4)
                 For i As Integer = 0 To iniNewData.Length - 1
                     Dim tFile As New 檔案物件
-                    Dim tt() As String = iniNewData(i).Split(",")
-                    If Not 位於資料夾內(根目錄 & Me.local存檔路徑 & "ftp\", tt(0)) Then
+                    Dim 欄位() As String = iniNewData(i).Split(",")
+                    If Not 位於資料夾內(根目錄 & Me.local存檔路徑 & "ftp\", 欄位(0)) Then
                         MessageBox.Show("請勿擅動檔案！因為您檔案不正確，請您重新安裝 005")
                         Me.Close()
                         Exit Sub
                     End If
-                    tFile.url相對路徑 = tt(0)
+                    tFile.url相對路徑 = 欄位(0)
                     tFile.版本 = verData & "/"
-                    tFile.存檔相對路徑 = Me.local存檔路徑 & "ftp\" & tt(0)
-                    tFile.MD5 = tt(2)
+                    tFile.存檔相對路徑 = Me.local存檔路徑 & "ftp\" & 欄位(0)
+                    tFile.MD5 = 欄位(2)
                     If 比對MD5(tFile.url相對路徑, tFile.MD5) = 1 Or 比對MD5(tFile.url相對路徑, tFile.MD5) = 0 Then
                         If Not Me.col需下載.Contains(tFile.url相對路徑) Then
                             If tFile.url相對路徑 = "solroTix.exe" Then
@@ -363,9 +357,9 @@ Public Class UpDateF
                 Dim tempFile2 As 檔案物件 = CType(Me.col需下載(1), 檔案物件)
                 Dim m下載百分率 As Decimal = CDec(Math.Round(m下載進度 / m下載總數 * 100, 2))
                 If m下載百分率 < 2 Then
-                    m下載百分率 = CDec(2)
+                    m下載百分率 = 2
                 ElseIf m下載百分率 > 99.97 Then
-                    m下載百分率 = CDec(99.97)
+                    m下載百分率 = 99.97D
                 End If
                 Me.通道_st(m下載百分率.ToString & "%")
                 http.下載檔案(可下載位置 + tempFile2.版本 + tempFile2.url相對路徑, 根目錄 & tempFile2.存檔相對路徑, tempFile2)
@@ -377,7 +371,7 @@ Public Class UpDateF
         End If
     End Sub
 
-    Private Sub http_下載事件(m此次長度 As Integer, m目前進度 As Long, m總大小 As Long) Handles http.下載進度
+    Private Sub http_下載進度(m此次長度 As Integer, m目前進度 As Long, m總大小 As Long) Handles http.下載進度
         通道_進度st(m目前進度.ToString)
     End Sub
 
@@ -385,7 +379,7 @@ Public Class UpDateF
     Public Sub 通道_st(st As String)
 
         If Me.InvokeRequired Then
-            Dim ta As New 通道a_Visible(AddressOf 通道_st)
+            Dim ta As New 通道_字串(AddressOf 通道_st)
             Me.BeginInvoke(ta, st)
         Else
             Me.進度Label.Text = st
@@ -394,7 +388,7 @@ Public Class UpDateF
     Public Sub 通道_Label2(st As String)
 
         If Me.InvokeRequired Then
-            Dim ta As New 通道a_Visible(AddressOf 通道_Label2)
+            Dim ta As New 通道_字串(AddressOf 通道_Label2)
             Me.BeginInvoke(ta, st)
         Else
             Me.TextBox1.Text = st
@@ -403,7 +397,7 @@ Public Class UpDateF
     End Sub
     Public Sub 通道_進度st(st As String)
         If Me.InvokeRequired Then
-            Dim ta As New 通道a_Visible(AddressOf 通道_進度st)
+            Dim ta As New 通道_字串(AddressOf 通道_進度st)
             Me.BeginInvoke(ta, st)
         Else
             Me.進度數值lb.Text = st
@@ -431,11 +425,11 @@ Public Class UpDateF
             Me.Close()
         End If
     End Sub
-    Private Delegate Sub 通道a_Visible(st As String)
+    Private Delegate Sub 通道_字串(st As String)
 
     Private Sub 搬移檔案_全部下載完成(目標路徑 As String, 相對路徑 As String, 存檔路徑 As String)
-        Dim tempPath As Object = 目標路徑 & 相對路徑
-        Dim tempoPath As Object = 存檔路徑 & 相對路徑
+        Dim tempPath As String = 目標路徑 & 相對路徑
+        Dim tempoPath As String = 存檔路徑 & 相對路徑
         Dim dirInfo As New System.IO.DirectoryInfo(tempPath)
         If Not dirInfo.Exists Then
             Exit Sub
@@ -494,9 +488,9 @@ Public Class UpDateF
         Me.通道_st("99.98%")
         '把檔案搬過去
         搬移檔案_是否無誤 = True
-        搬移檔案_全部下載完成(根目錄 & "update\ftp\", "", 根目錄)
+        搬移檔案_全部下載完成(根目錄 & Me.local存檔路徑 & "ftp\", "", 根目錄)
         If 搬移檔案_是否無誤 Then
-            System.IO.File.Copy(根目錄 & "update\" & Me.checkFileName, 根目錄 & Me.checkFileName, True)
+            System.IO.File.Copy(根目錄 & Me.local存檔路徑 & Me.checkFileName, 根目錄 & Me.checkFileName, True)
         End If
         Me.通道_st("99.99 %")
         開啟程式(根目錄 & "solroTix.exe")
@@ -566,7 +560,6 @@ Public Class UpDateF
         If Me.載點位置.Count <= 0 Then
             重設可用位置()
         End If
-        取得可用位置 = ""
         rndIndex = Me.rnd.Next(Me.載點位置.Count)
         取得可用位置 = CType(Me.載點位置(rndIndex), String)
         Me.載點位置.RemoveAt(rndIndex)
@@ -586,10 +579,10 @@ Public Class UpDateF
                         End If
 
                     ElseIf net.installYn = False Then
-                        waitItmeNet += 1
+                        waitTimeNet += 1
                         通道_Label2("請完成.net 4.0安裝")
-                        If waitItmeNet > 5 Then
-                            waitItmeNet = 0
+                        If waitTimeNet > 5 Then
+                            waitTimeNet = 0
                             CheckTime.Stop()
                             CheckTime.Enabled = False
                             MessageBox.Show("您未完成所需軟體安裝，將關閉程式")
@@ -603,8 +596,8 @@ Public Class UpDateF
 
                 If vs2015X86.installYn = False OrElse vs2015X86.installingYn Then
                     If vs2015X86.downEnable AndAlso vs2015X86.downFileOkYn Then
-                        If Not tempFlag Then
-                            tempFlag = True
+                        If Not vs2015X86安裝已開啟 Then
+                            vs2015X86安裝已開啟 = True
                             If 開啟程式(根目錄 & Me.local存檔路徑 & Me.vs2015X86.fileName) Then
                                 vs2015X86.installingYn = True
                             Else
@@ -621,10 +614,10 @@ Public Class UpDateF
                                 CheckTime.Enabled = False
                                 Me.主程式下載()
                             ElseIf vs2015X86.installYn = False Then
-                                waitItmevc2015 += 1
+                                waitTimeVc2015 += 1
                                 通道_Label2("請完成 Microsoft Visual C++ 2015 Redistributable (x86)安裝")
-                                If waitItmevc2015 > 5 Then
-                                    waitItmevc2015 = 0
+                                If waitTimeVc2015 > 5 Then
+                                    waitTimeVc2015 = 0
                                     CheckTime.Stop()
                                     CheckTime.Enabled = False
                                     MessageBox.Show("您未完成所需軟體安裝，將關閉程式")
