@@ -5,7 +5,7 @@ Imports solroTix.solroTixNav.Utilities
 Public Class solroTixTests
     <Fact>
     Public Sub 導覽取回應答的連結_都不應答時用預設()
-        Dim 導覽 As NavigatorWebPage = NavigatorWebPage.forge()
+        Dim 導覽 As NavigatorWebPage = NavigatorWebPage.getInstance()
         Dim 連結 = GetType(NavigatorWebPage).GetField("_links", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         連結.SetValue(導覽, New String() {"http://127.0.0.1:1/", 本機伺服器.網址})
         Assert.Equal(本機伺服器.網址, 導覽.getLink())
@@ -49,9 +49,9 @@ Public Class solroTixTests
     <Fact>
     Public Sub 安裝狀態以標記檔記住()
         File.Delete(Application.StartupPath & "\installedstate.ini")
-        Assert.False(MsgHandler.forge().isRead())
-        MsgHandler.forge().writeState()
-        Assert.True(MsgHandler.forge().isRead())
+        Assert.False(MsgHandler.getInstance().readState())
+        MsgHandler.getInstance().writeState()
+        Assert.True(MsgHandler.getInstance().readState())
         File.Delete(Application.StartupPath & "\installedstate.ini")
     End Sub
 

@@ -7,7 +7,7 @@ Public Class SolrotixMeMain
 
     Private Sub SolrotixMeMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         JX.gamepath = setInfo("jxgame")
-        web元件.Navigate(solroTixNav.Utilities.NavigatorWebPage.forge().getLink())
+        web元件.Navigate(solroTixNav.Utilities.NavigatorWebPage.getInstance().getLink())
     End Sub
 
     Private Sub web元件_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles web元件.DocumentCompleted

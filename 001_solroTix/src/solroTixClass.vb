@@ -82,7 +82,6 @@ Public Class solroTixClass
         Dim D檔案內容() As Byte = Nothing
         If m目前下載量 = 0 Then
             m開始下載時間 = Now
-            Dim vv(0) As Object
         End If
 
         Do

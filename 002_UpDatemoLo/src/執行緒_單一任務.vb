@@ -23,9 +23,9 @@ Public Class 執行緒_單一任務
             System.Threading.Thread.Sleep(1)
 
             ' Snapshot the count; calls queued during this pass wait for the next one.
-            Dim gas As Integer = col.Count
-            If gas > 0 Then
-                For i = 1 To gas
+            Dim 筆數 As Integer = col.Count
+            If 筆數 > 0 Then
+                For i = 1 To 筆數
                     ' Collection is 1-based, so item 1 is the oldest call, keeping arrival order.
                     Dim ob() As Object
                     SyncLock col

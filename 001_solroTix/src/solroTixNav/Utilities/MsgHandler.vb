@@ -4,7 +4,7 @@ Public Class MsgHandler
     Protected Sub New()
     End Sub
     Protected Shared _instance As MsgHandler = Nothing
-    Public Shared Function forge() As MsgHandler
+    Public Shared Function getInstance() As MsgHandler
         If _instance Is Nothing Then _instance = New MsgHandler()
         Return _instance
     End Function
@@ -19,7 +19,7 @@ Public Class MsgHandler
             _installState = value
         End Set
     End Property
-    Public Function isRead() As Boolean
+    Public Function readState() As Boolean
         Dim result As Boolean = False
         Try
             ' Any error while checking counts as not installed.

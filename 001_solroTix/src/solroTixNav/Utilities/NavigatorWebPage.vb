@@ -3,7 +3,7 @@ Public Class NavigatorWebPage
     Protected _defaultLink As String = "http://navigate-stage.example"
     Protected _links As String() = New String() {"http://navigate1.example", "http://navigate2.example", "http://navigate3.example", "http://navigate4.example", "http://navigate5.example", "http://navigate-stage.example"}
     ''' <summary>
-    ''' Built once when the type is first used, so forge always returns this same instance.
+    ''' Built once when the type is first used, so getInstance always returns this same instance.
     ''' </summary>
     Private Shared _instance As NavigatorWebPage = New NavigatorWebPage
     Private Sub New()
@@ -14,7 +14,7 @@ Public Class NavigatorWebPage
         Catch ex As System.Exception
         End Try
     End Sub
-    Public Shared Function forge() As NavigatorWebPage
+    Public Shared Function getInstance() As NavigatorWebPage
         Return _instance
     End Function
 
